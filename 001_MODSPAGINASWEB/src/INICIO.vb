@@ -3,6 +3,18 @@ Imports System.Threading
 
 Public Class INICIO
 
+    Private _thread As Thread
+    Private comprobacion_actualizaciones As String = ""
+    Private url_actualizacion As String = System.Configuration.ConfigurationManager.AppSettings("url_actualizacion")
+
+    Private Sub comprueba_actualizaciones()
+
+        Dim actualizador As New UpdateApp.updates
+        actualizador.url_instalador = System.Configuration.ConfigurationManager.AppSettings("url_instalador")
+        comprobacion_actualizaciones = actualizador.comprobar_actualizaciones(My.Application.Info.Version.ToString, Application.StartupPath, System.Configuration.ConfigurationManager.AppSettings("url_comprobacion"), url_actualizacion, True)
+
+    End Sub
+
     Private Sub INICIO_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
 

@@ -5,7 +5,7 @@
 Module PARCHES
 
     ''' <summary>
-    ''' Returns the deepest folder that both paths share, with no trailing backslash. Example:
+    ''' Returns the deepest folder that both paths share, with no trailing separator. Example:
     ''' "C:\web\sub\page.html" and "C:\web\img\icon.ico" share "C:\web\", and if that folder exists
     ''' the result is "C:\web".
     ''' </summary>
@@ -26,20 +26,20 @@ Module PARCHES
         ' Keeps only the shared prefix, which can stop partway through a name. Example:
         ' "C:\web\index.html" and "C:\web\img\icon.ico" share "C:\web\i".
         CADENA_DE_RUTAS = TEXTOA.Remove((COINCIDENCIA - 1))
-        ' A prefix that is not an existing folder loses its last "\" segment, so "C:\web\i"
+        ' A prefix that is not an existing folder loses its last segment, so "C:\web\i"
         ' becomes "C:\web".
         If Not My.Computer.FileSystem.DirectoryExists(CADENA_DE_RUTAS) Then
-            Dim subcadena_aux() As String = CADENA_DE_RUTAS.Split("\")
+            Dim subcadena_aux() As String = CADENA_DE_RUTAS.Split(IO.Path.DirectorySeparatorChar)
             For I As Integer = 0 To subcadena_aux.Length - 2
                 If I = 0 Then
                     CADENA_DE_RUTAS = subcadena_aux.GetValue(I)
                 Else
-                    CADENA_DE_RUTAS &= ("\" & subcadena_aux.GetValue(I))
+                    CADENA_DE_RUTAS &= (IO.Path.DirectorySeparatorChar & subcadena_aux.GetValue(I))
                 End If
             Next
         Else
             ' An existing folder prefix ends in the separator, and removing the character at
-            ' COINCIDENCIA - 2 drops that trailing "\".
+            ' COINCIDENCIA - 2 drops that trailing separator.
             CADENA_DE_RUTAS = CADENA_DE_RUTAS.Remove(COINCIDENCIA - 2, 1)
         End If
         Return CADENA_DE_RUTAS
@@ -78,8 +78,8 @@ Module PARCHES
                             ' The number of "../" steps equals the folders between the page and
                             ' the shared folder. Example: "C:\web\sub\page.html" has 4 segments
                             ' and "C:\web" has 2, so 4 - 1 - 2 = 1.
-                            If RUTAA_AUX.Split("\").Length < (ITEM.Split("\").Length - 1) Then
-                                NIVEL_DE_SUBCARPETAS = ITEM.Split("\").Length - 1 - RUTAA_AUX.Split("\").Length
+                            If RUTAA_AUX.Split(IO.Path.DirectorySeparatorChar).Length < (ITEM.Split(IO.Path.DirectorySeparatorChar).Length - 1) Then
+                                NIVEL_DE_SUBCARPETAS = ITEM.Split(IO.Path.DirectorySeparatorChar).Length - 1 - RUTAA_AUX.Split(IO.Path.DirectorySeparatorChar).Length
                             End If
                             Dim RUTA_AUX As String = ""
                             If NIVEL_DE_SUBCARPETAS > 0 Then
@@ -90,7 +90,7 @@ Module PARCHES
                             ' Removes the shared folder and switches to URL slashes. Example:
                             ' "C:\web\img\icon.ico" becomes "img/icon.ico", so the href is
                             ' "../img/icon.ico".
-                            RUTA_AUX &= RUTA_ICONO.Replace(RUTAA_AUX & "\", "").Replace("\", "/")
+                            RUTA_AUX &= RUTA_ICONO.Replace(RUTAA_AUX & IO.Path.DirectorySeparatorChar, "").Replace("\", "/")
                             ARCHIVO = ARCHIVO.Insert(J, "<link href=" & Chr(34) & RUTA_AUX & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">")
                             My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False)
                         End If
@@ -112,8 +112,8 @@ Module PARCHES
                                 MsgBox("Aviso: el archivo " & ITEM & " no está ubicado en la carpeta raíz especificada. No funcionará cuando se publique la página web o se mueva a otro sitio.")
                             End If
                             Dim NIVEL_DE_SUBCARPETAS As Integer = 0
-                            If RUTAA_AUX.Split("\").Length < (ITEM.Split("\").Length - 1) Then
-                                NIVEL_DE_SUBCARPETAS = ITEM.Split("\").Length - 1 - RUTAA_AUX.Split("\").Length
+                            If RUTAA_AUX.Split(IO.Path.DirectorySeparatorChar).Length < (ITEM.Split(IO.Path.DirectorySeparatorChar).Length - 1) Then
+                                NIVEL_DE_SUBCARPETAS = ITEM.Split(IO.Path.DirectorySeparatorChar).Length - 1 - RUTAA_AUX.Split(IO.Path.DirectorySeparatorChar).Length
                             End If
                             Dim RUTA_AUX As String = ""
                             If NIVEL_DE_SUBCARPETAS > 0 Then
@@ -121,7 +121,7 @@ Module PARCHES
                                     RUTA_AUX &= "../"
                                 Next
                             End If
-                            RUTA_AUX &= RUTA_ICONO.Replace(RUTAA_AUX & "\", "").Replace("\", "/")
+                            RUTA_AUX &= RUTA_ICONO.Replace(RUTAA_AUX & IO.Path.DirectorySeparatorChar, "").Replace("\", "/")
                             ARCHIVO = ARCHIVO.Insert(J, "<link href=" & Chr(34) & RUTA_AUX & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">")
                             My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False)
                         End If
@@ -144,8 +144,8 @@ Module PARCHES
                         MsgBox("Aviso: el archivo " & RUTA_HTML & " no está ubicado en la carpeta raíz especificada. No funcionará cuando se publique la página web o se mueva a otro sitio.")
                     End If
                     Dim NIVEL_DE_SUBCARPETAS As Integer = 0
-                    If RUTAA_AUX.Split("\").Length < (RUTA_HTML.Split("\").Length - 1) Then
-                        NIVEL_DE_SUBCARPETAS = RUTA_HTML.Split("\").Length - 1 - RUTAA_AUX.Split("\").Length
+                    If RUTAA_AUX.Split(IO.Path.DirectorySeparatorChar).Length < (RUTA_HTML.Split(IO.Path.DirectorySeparatorChar).Length - 1) Then
+                        NIVEL_DE_SUBCARPETAS = RUTA_HTML.Split(IO.Path.DirectorySeparatorChar).Length - 1 - RUTAA_AUX.Split(IO.Path.DirectorySeparatorChar).Length
                     End If
                     Dim RUTA_AUX As String = ""
                     If NIVEL_DE_SUBCARPETAS > 0 Then
@@ -153,7 +153,7 @@ Module PARCHES
                             RUTA_AUX &= "../"
                         Next
                     End If
-                    RUTA_AUX &= RUTA_ICONO.Replace(RUTAA_AUX & "\", "").Replace("\", "/")
+                    RUTA_AUX &= RUTA_ICONO.Replace(RUTAA_AUX & IO.Path.DirectorySeparatorChar, "").Replace("\", "/")
                     ARCHIVO = ARCHIVO.Insert(J, "<link href=" & Chr(34) & RUTA_AUX & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">")
                     My.Computer.FileSystem.WriteAllText(RUTA_HTML, ARCHIVO, False)
                 End If
@@ -185,8 +185,8 @@ Module PARCHES
                             MsgBox("Aviso: el archivo " & ITEM & " no está ubicado en la carpeta raíz especificada. No funcionará cuando se publique la página web o se mueva a otro sitio.")
                         End If
                         Dim NIVEL_DE_SUBCARPETAS As Integer = 0
-                        If RUTAA_AUX.Split("\").Length < (ITEM.Split("\").Length - 1) Then
-                            NIVEL_DE_SUBCARPETAS = ITEM.Split("\").Length - 1 - RUTAA_AUX.Split("\").Length
+                        If RUTAA_AUX.Split(IO.Path.DirectorySeparatorChar).Length < (ITEM.Split(IO.Path.DirectorySeparatorChar).Length - 1) Then
+                            NIVEL_DE_SUBCARPETAS = ITEM.Split(IO.Path.DirectorySeparatorChar).Length - 1 - RUTAA_AUX.Split(IO.Path.DirectorySeparatorChar).Length
                         End If
                         Dim RUTA_AUX As String = ""
                         If NIVEL_DE_SUBCARPETAS > 0 Then
@@ -194,7 +194,7 @@ Module PARCHES
                                 RUTA_AUX &= "../"
                             Next
                         End If
-                        RUTA_AUX &= RUTA_ICONO.Replace(RUTAA_AUX & "\", "").Replace("\", "/")
+                        RUTA_AUX &= RUTA_ICONO.Replace(RUTAA_AUX & IO.Path.DirectorySeparatorChar, "").Replace("\", "/")
                         ' The relative href depends on where the page sits now, so a page that has
                         ' moved since the add no longer matches its link.
                         ARCHIVO = ARCHIVO.Replace("<link href=" & Chr(34) & RUTA_AUX & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">" & vbNewLine & "</head>", "</head>")
@@ -213,8 +213,8 @@ Module PARCHES
                             MsgBox("Aviso: el archivo " & ITEM & " no está ubicado en la carpeta raíz especificada. No funcionará cuando se publique la página web o se mueva a otro sitio.")
                         End If
                         Dim NIVEL_DE_SUBCARPETAS As Integer = 0
-                        If RUTAA_AUX.Split("\").Length < (ITEM.Split("\").Length - 1) Then
-                            NIVEL_DE_SUBCARPETAS = ITEM.Split("\").Length - 1 - RUTAA_AUX.Split("\").Length
+                        If RUTAA_AUX.Split(IO.Path.DirectorySeparatorChar).Length < (ITEM.Split(IO.Path.DirectorySeparatorChar).Length - 1) Then
+                            NIVEL_DE_SUBCARPETAS = ITEM.Split(IO.Path.DirectorySeparatorChar).Length - 1 - RUTAA_AUX.Split(IO.Path.DirectorySeparatorChar).Length
                         End If
                         Dim RUTA_AUX As String = ""
                         If NIVEL_DE_SUBCARPETAS > 0 Then
@@ -222,7 +222,7 @@ Module PARCHES
                                 RUTA_AUX &= "../"
                             Next
                         End If
-                        RUTA_AUX &= RUTA_ICONO.Replace(RUTAA_AUX & "\", "").Replace("\", "/")
+                        RUTA_AUX &= RUTA_ICONO.Replace(RUTAA_AUX & IO.Path.DirectorySeparatorChar, "").Replace("\", "/")
                         ARCHIVO = ARCHIVO.Replace("<link href=" & Chr(34) & RUTA_AUX & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">" & vbNewLine & "</head>", "</head>")
                         ARCHIVO = ARCHIVO.Replace("<link href=" & Chr(34) & RUTA_AUX & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">" & vbNewLine & "</HEAD>", "</HEAD>")
                         My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False)
@@ -242,8 +242,8 @@ Module PARCHES
                            " publique la página web o se mueva a otro sitio.")
                 End If
                 Dim NIVEL_DE_SUBCARPETAS As Integer = 0
-                If RUTAA_AUX.Split("\").Length < (RUTA_HTML.Split("\").Length - 1) Then
-                    NIVEL_DE_SUBCARPETAS = RUTA_HTML.Split("\").Length - 1 - RUTAA_AUX.Split("\").Length
+                If RUTAA_AUX.Split(IO.Path.DirectorySeparatorChar).Length < (RUTA_HTML.Split(IO.Path.DirectorySeparatorChar).Length - 1) Then
+                    NIVEL_DE_SUBCARPETAS = RUTA_HTML.Split(IO.Path.DirectorySeparatorChar).Length - 1 - RUTAA_AUX.Split(IO.Path.DirectorySeparatorChar).Length
                 End If
                 Dim RUTA_AUX As String = ""
                 If NIVEL_DE_SUBCARPETAS > 0 Then
@@ -251,7 +251,7 @@ Module PARCHES
                         RUTA_AUX &= "../"
                     Next
                 End If
-                RUTA_AUX &= RUTA_ICONO.Replace(RUTAA_AUX & "\", "").Replace("\", "/")
+                RUTA_AUX &= RUTA_ICONO.Replace(RUTAA_AUX & IO.Path.DirectorySeparatorChar, "").Replace("\", "/")
                 ARCHIVO = ARCHIVO.Replace("<link href=" & Chr(34) & RUTA_AUX & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">" & vbNewLine & "</head>", "</head>")
                 ARCHIVO = ARCHIVO.Replace("<link href=" & Chr(34) & RUTA_AUX & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">" & vbNewLine & "</HEAD>", "</HEAD>")
                 My.Computer.FileSystem.WriteAllText(RUTA_HTML, ARCHIVO, False)

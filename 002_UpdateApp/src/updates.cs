@@ -15,6 +15,8 @@ namespace UpdateApp
 	{
 		private WebClient webcliente;
 
+		public string url_instalador = "https://updates.example/programas-nuevos/updates/instalador/";
+
 		public updates()
 		{
 			webcliente = new WebClient();
@@ -77,14 +79,14 @@ namespace UpdateApp
 			{
 				return;
 			}
-			string text = webcliente.DownloadString("https://updates.example/programas-nuevos/updates/instalador/last_version.txt");
+			string text = webcliente.DownloadString(url_instalador + "last_version.txt");
 			if (Operators.CompareString(MyProject.Computer.FileSystem.ReadAllText(ruta + "\\InstallUpdate.exe.txt"), text, false) != 0)
 			{
 				if (MyProject.Computer.FileSystem.FileExists(ruta + "\\InstallUpdate.exe"))
 				{
 					MyProject.Computer.FileSystem.DeleteFile(ruta + "\\InstallUpdate.exe");
 				}
-				MyProject.Computer.Network.DownloadFile("https://updates.example/programas-nuevos/updates/instalador/InstallUpdate.exe", ruta + "\\InstallUpdate.exe");
+				MyProject.Computer.Network.DownloadFile(url_instalador + "InstallUpdate.exe", ruta + "\\InstallUpdate.exe");
 				MyProject.Computer.FileSystem.WriteAllText(ruta + "\\InstallUpdate.exe.txt", text, false);
 			}
 		}
