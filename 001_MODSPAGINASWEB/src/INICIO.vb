@@ -60,6 +60,8 @@ Public Class INICIO
 
         Catch ex As Exception
 
+            MsgBox("Error: " & ex.Message)
+
         End Try
 
     End Sub
@@ -80,6 +82,8 @@ Public Class INICIO
             Me.Close()
 
         Catch ex As Exception
+
+            MsgBox("Error: " & ex.Message)
 
         End Try
 
@@ -182,6 +186,7 @@ Public Class INICIO
 
         FolderBrowserDialog1.SelectedPath = ""
         FolderBrowserDialog1.ShowDialog()
+        If FolderBrowserDialog1.SelectedPath = "" Then Exit Sub
         txtRuta.Text = FolderBrowserDialog1.SelectedPath
 
     End Sub

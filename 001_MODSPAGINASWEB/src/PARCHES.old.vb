@@ -14,19 +14,19 @@ Module PARCHES_viejo
                     If I > 0 Then
                         ARCHIVO = ARCHIVO.Insert(I, vbNewLine)
                         Dim J As Integer = ARCHIVO.IndexOf(vbNewLine & "</head>")
-                        If RUTA_ICONO.Contains("http") Then
+                        If RUTA_ICONO.StartsWith("http") Then
                             ARCHIVO = ARCHIVO.Insert(J, "<link href=" & Chr(34) & RUTA_ICONO & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">")
                             My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False)
                         ElseIf ITEM.Split("\").Count - 1 > RAIZ.Split("\").Count Then
                             ' This branch runs when the page is in a subfolder of RAIZ. Example:
                             ' RAIZ "C:\web" has 2 segments and "C:\web\sub\page.html" has 4, and 4
                             ' - 1 > 2. It assumes RUTA_ICONO starts with RAIZ, and the leading "\"
-                            ' it keeps becomes "/".
-                            Dim RUTA_AUX As String = RUTA_ICONO.Substring(RAIZ.Length).Replace("\", "/")
+                            ' after RAIZ is dropped.
+                            Dim RUTA_AUX As String = RUTA_ICONO.Substring(RAIZ.Length + 1).Replace("\", "/")
                             ' Adds one "../" per pass. For RAIZ "C:\web" and
                             ' "C:\web\sub\page.html", the rest "\sub\page.html" splits into 3
-                            ' parts, so the loop runs twice.
-                            For I1 = 0 To ITEM.Substring(RAIZ.Length).Split("\").Count - 1 - 1
+                            ' parts, one more than its folders, so the loop runs once.
+                            For I1 = 0 To ITEM.Substring(RAIZ.Length).Split("\").Count - 1 - 2
                                 RUTA_AUX = "../" & RUTA_AUX
                             Next
                             ARCHIVO = ARCHIVO.Insert(J, "<link href=" & Chr(34) & RUTA_AUX & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">")
@@ -50,12 +50,12 @@ Module PARCHES_viejo
                     If I > 0 Then
                         ARCHIVO = ARCHIVO.Insert(I, vbNewLine)
                         Dim J As Integer = ARCHIVO.IndexOf(vbNewLine & "</head>")
-                        If RUTA_ICONO.Contains("http") Then
+                        If RUTA_ICONO.StartsWith("http") Then
                             ARCHIVO = ARCHIVO.Insert(J, "<link href=" & Chr(34) & RUTA_ICONO & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">")
                             My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False)
                         ElseIf ITEM.Split("\").Count - 1 > RAIZ.Split("\").Count Then
-                            Dim RUTA_AUX As String = RUTA_ICONO.Substring(RAIZ.Length).Replace("\", "/")
-                            For I1 = 0 To ITEM.Substring(RAIZ.Length).Split("\").Count - 1 - 1
+                            Dim RUTA_AUX As String = RUTA_ICONO.Substring(RAIZ.Length + 1).Replace("\", "/")
+                            For I1 = 0 To ITEM.Substring(RAIZ.Length).Split("\").Count - 1 - 2
                                 RUTA_AUX = "../" & RUTA_AUX
                             Next
                             ARCHIVO = ARCHIVO.Insert(J, "<link href=" & Chr(34) & RUTA_AUX & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">")
@@ -86,12 +86,12 @@ Module PARCHES_viejo
                     Dim ARCHIVO As String = My.Computer.FileSystem.ReadAllText(ITEM)
                     ' A page with no "</head>", or with it at index 0, is not rewritten.
                     If ARCHIVO.IndexOf("</head>") > 0 Then
-                        If RUTA_ICONO.Contains("http") Then
+                        If RUTA_ICONO.StartsWith("http") Then
                             ARCHIVO = ARCHIVO.Replace("<link href=" & Chr(34) & RUTA_ICONO & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">" & vbNewLine & "</head>", "</head>")
                             My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False)
                         ElseIf ITEM.Split("\").Count - 1 > RAIZ.Split("\").Count Then
-                            Dim RUTA_AUX As String = RUTA_ICONO.Substring(RAIZ.Length).Replace("\", "/")
-                            For I1 = 0 To ITEM.Substring(RAIZ.Length).Split("\").Count - 1 - 1
+                            Dim RUTA_AUX As String = RUTA_ICONO.Substring(RAIZ.Length + 1).Replace("\", "/")
+                            For I1 = 0 To ITEM.Substring(RAIZ.Length).Split("\").Count - 1 - 2
                                 RUTA_AUX = "../" & RUTA_AUX
                             Next
                             ARCHIVO = ARCHIVO.Replace("<link href=" & Chr(34) & RUTA_AUX & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">" & vbNewLine & "</head>", "</head>")
@@ -111,12 +111,12 @@ Module PARCHES_viejo
                 If ITEM.Contains(".htm") Then
                     Dim ARCHIVO As String = My.Computer.FileSystem.ReadAllText(ITEM)
                     If ARCHIVO.IndexOf("</head>") > 0 Then
-                        If RUTA_ICONO.Contains("http") Then
+                        If RUTA_ICONO.StartsWith("http") Then
                             ARCHIVO = ARCHIVO.Replace("<link href=" & Chr(34) & RUTA_ICONO & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">" & vbNewLine & "</head>", "</head>")
                             My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False)
                         ElseIf ITEM.Split("\").Count - 1 > RAIZ.Split("\").Count Then
-                            Dim RUTA_AUX As String = RUTA_ICONO.Substring(RAIZ.Length).Replace("\", "/")
-                            For I1 = 0 To ITEM.Substring(RAIZ.Length).Split("\").Count - 1 - 1
+                            Dim RUTA_AUX As String = RUTA_ICONO.Substring(RAIZ.Length + 1).Replace("\", "/")
+                            For I1 = 0 To ITEM.Substring(RAIZ.Length).Split("\").Count - 1 - 2
                                 RUTA_AUX = "../" & RUTA_AUX
                             Next
                             ARCHIVO = ARCHIVO.Replace("<link href=" & Chr(34) & RUTA_AUX & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">" & vbNewLine & "</head>", "</head>")

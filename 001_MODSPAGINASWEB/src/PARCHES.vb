@@ -28,7 +28,9 @@ Module PARCHES
         CADENA_DE_RUTAS = TEXTOA.Remove((COINCIDENCIA - 1))
         ' A prefix that is not an existing folder loses its last segment, so "C:\web\i"
         ' becomes "C:\web".
-        If Not My.Computer.FileSystem.DirectoryExists(CADENA_DE_RUTAS) Then
+        ' So does an existing folder cut short before its separator: "C:\web\sub\page.html" and
+        ' "C:\web\sub2\icon.ico" share "C:\web\sub", which becomes "C:\web".
+        If Not My.Computer.FileSystem.DirectoryExists(CADENA_DE_RUTAS) OrElse Not CADENA_DE_RUTAS.EndsWith(IO.Path.DirectorySeparatorChar) Then
             Dim subcadena_aux() As String = CADENA_DE_RUTAS.Split(IO.Path.DirectorySeparatorChar)
             For I As Integer = 0 To subcadena_aux.Length - 2
                 If I = 0 Then
@@ -45,14 +47,31 @@ Module PARCHES
         Return CADENA_DE_RUTAS
     End Function
 
+    ''' <summary>
+    ''' Returns the encoding to read and write a page in, so that a rewrite keeps each character:
+    ''' the one its byte order mark names, else UTF-8 when all of it is valid UTF-8, else Latin-1,
+    ''' which keeps every byte of a page saved in a legacy single-byte encoding as it is.
+    ''' </summary>
+    Private Function CODIFICACION_DEL_ARCHIVO(ByRef RUTA As String) As System.Text.Encoding
+        Using LECTOR As New IO.StreamReader(RUTA, New System.Text.UTF8Encoding(False, True), True)
+            Try
+                LECTOR.ReadToEnd()
+                Return LECTOR.CurrentEncoding
+            Catch ex As System.Text.DecoderFallbackException
+                Return System.Text.Encoding.GetEncoding(28591)
+            End Try
+        End Using
+    End Function
+
     Public Sub AGREGAR_ICONO_PAGINA_WEB_NAVEGADOR(ByRef RAIZ As String, ByRef RUTA_ICONO As String, ByRef TODOS_LOS_ARCHIVOS_HTML As Boolean, ByRef RUTA_HTML As String)
         If TODOS_LOS_ARCHIVOS_HTML Then
             For Each ITEM As String In My.Computer.FileSystem.GetFiles(RAIZ, FileIO.SearchOption.SearchAllSubDirectories)
                 ' The ".html" test comes before the ".htm" ElseIf because every ".html" path also
                 ' contains ".htm". Contains looks at the whole path, so a folder name containing
                 ' ".htm" also matches.
-                If ITEM.Contains(".html") Then
-                    Dim ARCHIVO As String = My.Computer.FileSystem.ReadAllText(ITEM)
+                If ITEM.ToLower.Contains(".html") Then
+                    Dim CODIFICACION As System.Text.Encoding = CODIFICACION_DEL_ARCHIVO(ITEM)
+                    Dim ARCHIVO As String = My.Computer.FileSystem.ReadAllText(ITEM, CODIFICACION)
                     Dim I As Integer = ARCHIVO.IndexOf("</head>", StringComparison.CurrentCultureIgnoreCase)
                     ' A page with no "</head>", or with it at index 0, is skipped and not
                     ' rewritten.
@@ -62,11 +81,11 @@ Module PARCHES
                         ' searches for.
                         ARCHIVO = ARCHIVO.Insert(I, vbNewLine)
                         Dim J As Integer = ARCHIVO.IndexOf(vbNewLine & "</head>", StringComparison.CurrentCultureIgnoreCase)
-                        ' An icon path containing "http" anywhere is written verbatim, and every
+                        ' An icon path starting with "http" is written verbatim, and every
                         ' other value is treated as a local file path.
-                        If RUTA_ICONO.Contains("http") Then
+                        If RUTA_ICONO.StartsWith("http") Then
                             ARCHIVO = ARCHIVO.Insert(J, "<link href=" & Chr(34) & RUTA_ICONO & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">")
-                            My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False)
+                            My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False, CODIFICACION)
                         Else
                             Dim RUTAA_AUX As String = COMPARAR_RUTAS(ITEM, RUTA_ICONO)
                             ' This only warns: the link is still written when the shared folder
@@ -92,20 +111,21 @@ Module PARCHES
                             ' "../img/icon.ico".
                             RUTA_AUX &= RUTA_ICONO.Replace(RUTAA_AUX & IO.Path.DirectorySeparatorChar, "").Replace("\", "/")
                             ARCHIVO = ARCHIVO.Insert(J, "<link href=" & Chr(34) & RUTA_AUX & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">")
-                            My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False)
+                            My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False, CODIFICACION)
                         End If
                     End If
-                ElseIf ITEM.Contains(".htm") Then
+                ElseIf ITEM.ToLower.Contains(".htm") Then
                     ' Same steps as the .html branch. A change there has to be repeated here and
                     ' in the single-file branch.
-                    Dim ARCHIVO As String = My.Computer.FileSystem.ReadAllText(ITEM)
+                    Dim CODIFICACION As System.Text.Encoding = CODIFICACION_DEL_ARCHIVO(ITEM)
+                    Dim ARCHIVO As String = My.Computer.FileSystem.ReadAllText(ITEM, CODIFICACION)
                     Dim I As Integer = ARCHIVO.IndexOf("</head>", StringComparison.CurrentCultureIgnoreCase)
                     If I > 0 Then
                         ARCHIVO = ARCHIVO.Insert(I, vbNewLine)
                         Dim J As Integer = ARCHIVO.IndexOf(vbNewLine & "</head>", StringComparison.CurrentCultureIgnoreCase)
-                        If RUTA_ICONO.Contains("http") Then
+                        If RUTA_ICONO.StartsWith("http") Then
                             ARCHIVO = ARCHIVO.Insert(J, "<link href=" & Chr(34) & RUTA_ICONO & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">")
-                            My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False)
+                            My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False, CODIFICACION)
                         Else
                             Dim RUTAA_AUX As String = COMPARAR_RUTAS(ITEM, RUTA_ICONO)
                             If Not RUTAA_AUX.Contains(RAIZ) Then
@@ -123,21 +143,22 @@ Module PARCHES
                             End If
                             RUTA_AUX &= RUTA_ICONO.Replace(RUTAA_AUX & IO.Path.DirectorySeparatorChar, "").Replace("\", "/")
                             ARCHIVO = ARCHIVO.Insert(J, "<link href=" & Chr(34) & RUTA_AUX & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">")
-                            My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False)
+                            My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False, CODIFICACION)
                         End If
                     End If
                 End If
             Next
         Else
             ' In single-file mode, RAIZ is used only for the warning check.
-            Dim ARCHIVO As String = My.Computer.FileSystem.ReadAllText(RUTA_HTML)
+            Dim CODIFICACION As System.Text.Encoding = CODIFICACION_DEL_ARCHIVO(RUTA_HTML)
+            Dim ARCHIVO As String = My.Computer.FileSystem.ReadAllText(RUTA_HTML, CODIFICACION)
             Dim I As Integer = ARCHIVO.IndexOf("</head>", StringComparison.CurrentCultureIgnoreCase)
             If I > 0 Then
                 ARCHIVO = ARCHIVO.Insert(I, vbNewLine)
                 Dim J As Integer = ARCHIVO.IndexOf(vbNewLine & "</head>", StringComparison.CurrentCultureIgnoreCase)
-                If RUTA_ICONO.Contains("http") Then
+                If RUTA_ICONO.StartsWith("http") Then
                     ARCHIVO = ARCHIVO.Insert(J, "<link href=" & Chr(34) & RUTA_ICONO & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">")
-                    My.Computer.FileSystem.WriteAllText(RUTA_HTML, ARCHIVO, False)
+                    My.Computer.FileSystem.WriteAllText(RUTA_HTML, ARCHIVO, False, CODIFICACION)
                 Else
                     Dim RUTAA_AUX As String = COMPARAR_RUTAS(RUTA_HTML, RUTA_ICONO)
                     If Not RUTAA_AUX.Contains(RAIZ) Then
@@ -155,7 +176,7 @@ Module PARCHES
                     End If
                     RUTA_AUX &= RUTA_ICONO.Replace(RUTAA_AUX & IO.Path.DirectorySeparatorChar, "").Replace("\", "/")
                     ARCHIVO = ARCHIVO.Insert(J, "<link href=" & Chr(34) & RUTA_AUX & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">")
-                    My.Computer.FileSystem.WriteAllText(RUTA_HTML, ARCHIVO, False)
+                    My.Computer.FileSystem.WriteAllText(RUTA_HTML, ARCHIVO, False, CODIFICACION)
                 End If
             End If
         End If
@@ -169,16 +190,17 @@ Module PARCHES
     Public Sub ELIMINAR_ICONO_PAGINA_WEB_NAVEGADOR(ByRef RAIZ As String, ByRef RUTA_ICONO As String, ByRef TODOS_LOS_ARCHIVOS_HTML As Boolean, ByRef RUTA_HTML As String)
         If TODOS_LOS_ARCHIVOS_HTML Then
             For Each ITEM As String In My.Computer.FileSystem.GetFiles(RAIZ, FileIO.SearchOption.SearchAllSubDirectories)
-                If ITEM.Contains(".html") Then
-                    Dim ARCHIVO As String = My.Computer.FileSystem.ReadAllText(ITEM)
-                    If RUTA_ICONO.Contains("http") Then
+                If ITEM.ToLower.Contains(".html") Then
+                    Dim CODIFICACION As System.Text.Encoding = CODIFICACION_DEL_ARCHIVO(ITEM)
+                    Dim ARCHIVO As String = My.Computer.FileSystem.ReadAllText(ITEM, CODIFICACION)
+                    If RUTA_ICONO.StartsWith("http") Then
                         ' Only a link followed directly by CRLF and "</head>" or "</HEAD>" is
                         ' removed. Other casings such as "</Head>", LF-only line breaks, or a link
                         ' elsewhere in the head stay as they are. Replace does not rescan, so each
                         ' run removes at most one stacked duplicate before each </head>.
                         ARCHIVO = ARCHIVO.Replace("<link href=" & Chr(34) & RUTA_ICONO & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">" & vbNewLine & "</head>", "</head>")
                         ARCHIVO = ARCHIVO.Replace("<link href=" & Chr(34) & RUTA_ICONO & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">" & vbNewLine & "</HEAD>", "</HEAD>")
-                        My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False)
+                        My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False, CODIFICACION)
                     Else
                         Dim RUTAA_AUX As String = COMPARAR_RUTAS(ITEM, RUTA_ICONO)
                         If Not RUTAA_AUX.Contains(RAIZ) Then
@@ -199,14 +221,15 @@ Module PARCHES
                         ' moved since the add no longer matches its link.
                         ARCHIVO = ARCHIVO.Replace("<link href=" & Chr(34) & RUTA_AUX & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">" & vbNewLine & "</head>", "</head>")
                         ARCHIVO = ARCHIVO.Replace("<link href=" & Chr(34) & RUTA_AUX & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">" & vbNewLine & "</HEAD>", "</HEAD>")
-                        My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False)
+                        My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False, CODIFICACION)
                     End If
-                ElseIf ITEM.Contains(".htm") Then
-                    Dim ARCHIVO As String = My.Computer.FileSystem.ReadAllText(ITEM)
-                    If RUTA_ICONO.Contains("http") Then
+                ElseIf ITEM.ToLower.Contains(".htm") Then
+                    Dim CODIFICACION As System.Text.Encoding = CODIFICACION_DEL_ARCHIVO(ITEM)
+                    Dim ARCHIVO As String = My.Computer.FileSystem.ReadAllText(ITEM, CODIFICACION)
+                    If RUTA_ICONO.StartsWith("http") Then
                         ARCHIVO = ARCHIVO.Replace("<link href=" & Chr(34) & RUTA_ICONO & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">" & vbNewLine & "</head>", "</head>")
                         ARCHIVO = ARCHIVO.Replace("<link href=" & Chr(34) & RUTA_ICONO & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">" & vbNewLine & "</HEAD>", "</HEAD>")
-                        My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False)
+                        My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False, CODIFICACION)
                     Else
                         Dim RUTAA_AUX As String = COMPARAR_RUTAS(ITEM, RUTA_ICONO)
                         If Not RUTAA_AUX.Contains(RAIZ) Then
@@ -225,16 +248,17 @@ Module PARCHES
                         RUTA_AUX &= RUTA_ICONO.Replace(RUTAA_AUX & IO.Path.DirectorySeparatorChar, "").Replace("\", "/")
                         ARCHIVO = ARCHIVO.Replace("<link href=" & Chr(34) & RUTA_AUX & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">" & vbNewLine & "</head>", "</head>")
                         ARCHIVO = ARCHIVO.Replace("<link href=" & Chr(34) & RUTA_AUX & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">" & vbNewLine & "</HEAD>", "</HEAD>")
-                        My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False)
+                        My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False, CODIFICACION)
                     End If
                 End If
             Next
         Else
-            Dim ARCHIVO As String = My.Computer.FileSystem.ReadAllText(RUTA_HTML)
-            If RUTA_ICONO.Contains("http") Then
+            Dim CODIFICACION As System.Text.Encoding = CODIFICACION_DEL_ARCHIVO(RUTA_HTML)
+            Dim ARCHIVO As String = My.Computer.FileSystem.ReadAllText(RUTA_HTML, CODIFICACION)
+            If RUTA_ICONO.StartsWith("http") Then
                 ARCHIVO = ARCHIVO.Replace("<link href=" & Chr(34) & RUTA_ICONO & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">" & vbNewLine & "</head>", "</head>")
                 ARCHIVO = ARCHIVO.Replace("<link href=" & Chr(34) & RUTA_ICONO & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">" & vbNewLine & "</HEAD>", "</HEAD>")
-                My.Computer.FileSystem.WriteAllText(RUTA_HTML, ARCHIVO, False)
+                My.Computer.FileSystem.WriteAllText(RUTA_HTML, ARCHIVO, False, CODIFICACION)
             Else
                 Dim RUTAA_AUX As String = COMPARAR_RUTAS(RUTA_HTML, RUTA_ICONO)
                 If Not RUTAA_AUX.Contains(RAIZ) Then
@@ -254,7 +278,7 @@ Module PARCHES
                 RUTA_AUX &= RUTA_ICONO.Replace(RUTAA_AUX & IO.Path.DirectorySeparatorChar, "").Replace("\", "/")
                 ARCHIVO = ARCHIVO.Replace("<link href=" & Chr(34) & RUTA_AUX & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">" & vbNewLine & "</head>", "</head>")
                 ARCHIVO = ARCHIVO.Replace("<link href=" & Chr(34) & RUTA_AUX & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">" & vbNewLine & "</HEAD>", "</HEAD>")
-                My.Computer.FileSystem.WriteAllText(RUTA_HTML, ARCHIVO, False)
+                My.Computer.FileSystem.WriteAllText(RUTA_HTML, ARCHIVO, False, CODIFICACION)
             End If
         End If
     End Sub
@@ -266,20 +290,21 @@ Module PARCHES
     Public Sub APLICA_ABRIR_VINCULOS_NUEVA_PESTAÑA(ByRef RAIZ As String, ByRef TODOS_LOS_ARCHIVOS_HTML As Boolean, ByRef RUTA_HTML As String)
         If TODOS_LOS_ARCHIVOS_HTML Then
             For Each ITEM In My.Computer.FileSystem.GetFiles(RAIZ, FileIO.SearchOption.SearchAllSubDirectories)
-                If ITEM.Contains(".html") Then
-                    Dim ARCHIVO As String = My.Computer.FileSystem.ReadAllText(ITEM)
+                If ITEM.ToLower.Contains(".html") Then
+                    Dim CODIFICACION As System.Text.Encoding = CODIFICACION_DEL_ARCHIVO(ITEM)
+                    Dim ARCHIVO As String = My.Computer.FileSystem.ReadAllText(ITEM, CODIFICACION)
                     Dim J As Integer = ARCHIVO.IndexOf("<a href=", StringComparison.CurrentCultureIgnoreCase)
                     ' A page whose first "<a href=" is missing or at index 0 is skipped.
                     If J > 0 Then
                         Dim K As Integer = ARCHIVO.IndexOf(">", J, StringComparison.CurrentCultureIgnoreCase)
-                        ' Regex.Matches is case-sensitive here, while the IndexOf calls ignore
+                        ' Regex.Matches ignores case here, just as the IndexOf calls ignore
                         ' case. "<a href=" has no special characters, so it matches literally.
-                        Dim L As Integer = System.Text.RegularExpressions.Regex.Matches(ARCHIVO, "<a href=").Count
+                        Dim L As Integer = System.Text.RegularExpressions.Regex.Matches(ARCHIVO, "<a href=", System.Text.RegularExpressions.RegexOptions.IgnoreCase).Count
                         For I1 = 1 To L
                             ' The file is rewritten after each insertion, so a page with 20 links
                             ' is written 20 times.
                             ARCHIVO = ARCHIVO.Insert(K, " target=" & Chr(34) & "_blank" & Chr(34))
-                            My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False)
+                            My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False, CODIFICACION)
                             If I1 <> L Then
                                 ' The search starts at K, which now points at the inserted text,
                                 ' so it moves past the tag just changed.
@@ -288,15 +313,16 @@ Module PARCHES
                             End If
                         Next
                     End If
-                ElseIf ITEM.Contains(".htm") Then
-                    Dim ARCHIVO As String = My.Computer.FileSystem.ReadAllText(ITEM)
+                ElseIf ITEM.ToLower.Contains(".htm") Then
+                    Dim CODIFICACION As System.Text.Encoding = CODIFICACION_DEL_ARCHIVO(ITEM)
+                    Dim ARCHIVO As String = My.Computer.FileSystem.ReadAllText(ITEM, CODIFICACION)
                     Dim J As Integer = ARCHIVO.IndexOf("<a href=", StringComparison.CurrentCultureIgnoreCase)
                     If J > 0 Then
                         Dim K As Integer = ARCHIVO.IndexOf(">", J, StringComparison.CurrentCultureIgnoreCase)
-                        Dim L As Integer = System.Text.RegularExpressions.Regex.Matches(ARCHIVO, "<a href=").Count
+                        Dim L As Integer = System.Text.RegularExpressions.Regex.Matches(ARCHIVO, "<a href=", System.Text.RegularExpressions.RegexOptions.IgnoreCase).Count
                         For I1 = 1 To L
                             ARCHIVO = ARCHIVO.Insert(K, " target=" & Chr(34) & "_blank" & Chr(34))
-                            My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False)
+                            My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False, CODIFICACION)
                             If I1 <> L Then
                                 J = ARCHIVO.IndexOf("<a href=", K, StringComparison.CurrentCultureIgnoreCase)
                                 K = ARCHIVO.IndexOf(">", J, StringComparison.CurrentCultureIgnoreCase)
@@ -306,14 +332,15 @@ Module PARCHES
                 End If
             Next
         Else
-            Dim ARCHIVO As String = My.Computer.FileSystem.ReadAllText(RUTA_HTML)
+            Dim CODIFICACION As System.Text.Encoding = CODIFICACION_DEL_ARCHIVO(RUTA_HTML)
+            Dim ARCHIVO As String = My.Computer.FileSystem.ReadAllText(RUTA_HTML, CODIFICACION)
             Dim J As Integer = ARCHIVO.IndexOf("<a href=", StringComparison.CurrentCultureIgnoreCase)
             If J > 0 Then
                 Dim K As Integer = ARCHIVO.IndexOf(">", J, StringComparison.CurrentCultureIgnoreCase)
-                Dim L As Integer = System.Text.RegularExpressions.Regex.Matches(ARCHIVO, "<a href=").Count
+                Dim L As Integer = System.Text.RegularExpressions.Regex.Matches(ARCHIVO, "<a href=", System.Text.RegularExpressions.RegexOptions.IgnoreCase).Count
                 For I1 = 1 To L
                     ARCHIVO = ARCHIVO.Insert(K, " target=" & Chr(34) & "_blank" & Chr(34))
-                    My.Computer.FileSystem.WriteAllText(RUTA_HTML, ARCHIVO, False)
+                    My.Computer.FileSystem.WriteAllText(RUTA_HTML, ARCHIVO, False, CODIFICACION)
                     If I1 <> L Then
                         J = ARCHIVO.IndexOf("<a href=", K, StringComparison.CurrentCultureIgnoreCase)
                         K = ARCHIVO.IndexOf(">", J, StringComparison.CurrentCultureIgnoreCase)
@@ -331,20 +358,23 @@ Module PARCHES
     Public Sub QUITA_ABRIR_VINCULOS_NUEVA_PESTAÑA(ByRef RAIZ As String, ByRef TODOS_LOS_ARCHIVOS_HTML As Boolean, ByRef RUTA_HTML As String)
         If TODOS_LOS_ARCHIVOS_HTML Then
             For Each ITEM In My.Computer.FileSystem.GetFiles(RAIZ, FileIO.SearchOption.SearchAllSubDirectories)
-                If ITEM.Contains(".html") Then
-                    Dim ARCHIVO As String = My.Computer.FileSystem.ReadAllText(ITEM)
+                If ITEM.ToLower.Contains(".html") Then
+                    Dim CODIFICACION As System.Text.Encoding = CODIFICACION_DEL_ARCHIVO(ITEM)
+                    Dim ARCHIVO As String = My.Computer.FileSystem.ReadAllText(ITEM, CODIFICACION)
                     ARCHIVO = ARCHIVO.Replace(" target=" & Chr(34) & "_blank" & Chr(34), "")
-                    My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False)
-                ElseIf ITEM.Contains(".htm") Then
-                    Dim ARCHIVO As String = My.Computer.FileSystem.ReadAllText(ITEM)
+                    My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False, CODIFICACION)
+                ElseIf ITEM.ToLower.Contains(".htm") Then
+                    Dim CODIFICACION As System.Text.Encoding = CODIFICACION_DEL_ARCHIVO(ITEM)
+                    Dim ARCHIVO As String = My.Computer.FileSystem.ReadAllText(ITEM, CODIFICACION)
                     ARCHIVO = ARCHIVO.Replace(" target=" & Chr(34) & "_blank" & Chr(34), "")
-                    My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False)
+                    My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False, CODIFICACION)
                 End If
             Next
         Else
-            Dim ARCHIVO As String = My.Computer.FileSystem.ReadAllText(RUTA_HTML)
+            Dim CODIFICACION As System.Text.Encoding = CODIFICACION_DEL_ARCHIVO(RUTA_HTML)
+            Dim ARCHIVO As String = My.Computer.FileSystem.ReadAllText(RUTA_HTML, CODIFICACION)
             ARCHIVO = ARCHIVO.Replace(" target=" & Chr(34) & "_blank" & Chr(34), "")
-            My.Computer.FileSystem.WriteAllText(RUTA_HTML, ARCHIVO, False)
+            My.Computer.FileSystem.WriteAllText(RUTA_HTML, ARCHIVO, False, CODIFICACION)
         End If
     End Sub
 

@@ -57,7 +57,7 @@ Public Class PARCHESTests
     End Sub
 
     <Fact>
-    Public Sub VinculosEnPestañaNueva_SeAplicanYSeQuitanEnUnSoloArchivo()
+    Public Sub VinculosEnPestañaNueva_SeAplicanYSeQuitan()
         Dim archivo As String = Path.Combine(raiz, "index.html")
         Dim sin_vinculos As String = Path.Combine(raiz, "sinhead.html")
         PARCHES.APLICA_ABRIR_VINCULOS_NUEVA_PESTAÑA(raiz, False, archivo)
@@ -68,6 +68,13 @@ Public Class PARCHESTests
 
         PARCHES.QUITA_ABRIR_VINCULOS_NUEVA_PESTAÑA(raiz, False, archivo)
         Assert.Equal(PAGINA, Leer("index.html"))
+
+        ' A page saved in a legacy single-byte encoding keeps its accented characters.
+        Dim latin1 As Encoding = Encoding.GetEncoding(28591)
+        Dim antigua As String = Path.Combine(raiz, "antigua.html")
+        File.WriteAllText(antigua, "<p>canción <a href=""a.html"" target=""_blank"">a</a></p>", latin1)
+        PARCHES.QUITA_ABRIR_VINCULOS_NUEVA_PESTAÑA(raiz, True, Nothing)
+        Assert.Equal(latin1.GetBytes("<p>canción <a href=""a.html"">a</a></p>"), File.ReadAllBytes(antigua))
     End Sub
 
 End Class
