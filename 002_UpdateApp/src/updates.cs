@@ -63,12 +63,9 @@ namespace UpdateApp
 					result = "No hay internet.";
 				}
 			}
-			catch (Exception ex)
+			catch (Exception error)
 			{
-				ProjectData.SetProjectError(ex);
-				Exception error = ex;
 				result = "Error:\r\n\r\n" + error.Message + "\r\n" + error.ToString();
-				ProjectData.ClearProjectError();
 			}
 			return result;
 		}
@@ -79,15 +76,15 @@ namespace UpdateApp
 			{
 				return;
 			}
-			string text = webcliente.DownloadString(url_instalador + "last_version.txt");
-			if (Operators.CompareString(MyProject.Computer.FileSystem.ReadAllText(ruta + "\\InstallUpdate.exe.txt"), text, false) != 0)
+			string version_instalador = webcliente.DownloadString(url_instalador + "last_version.txt");
+			if (Operators.CompareString(MyProject.Computer.FileSystem.ReadAllText(ruta + "\\InstallUpdate.exe.txt"), version_instalador, false) != 0)
 			{
 				if (MyProject.Computer.FileSystem.FileExists(ruta + "\\InstallUpdate.exe"))
 				{
 					MyProject.Computer.FileSystem.DeleteFile(ruta + "\\InstallUpdate.exe");
 				}
 				MyProject.Computer.Network.DownloadFile(url_instalador + "InstallUpdate.exe", ruta + "\\InstallUpdate.exe");
-				MyProject.Computer.FileSystem.WriteAllText(ruta + "\\InstallUpdate.exe.txt", text, false);
+				MyProject.Computer.FileSystem.WriteAllText(ruta + "\\InstallUpdate.exe.txt", version_instalador, false);
 			}
 		}
 	}
