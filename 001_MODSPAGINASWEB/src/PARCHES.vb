@@ -5,7 +5,7 @@
 Module PARCHES
 
     ''' <summary>
-    ''' Returns the deepest folder that both paths share, with no trailing separator. Example:
+    ''' Returns the deepest folder that both paths share, with no trailing backslash. Example:
     ''' "C:\web\sub\page.html" and "C:\web\img\icon.ico" share "C:\web\", and if that folder exists
     ''' the result is "C:\web".
     ''' </summary>
@@ -26,7 +26,7 @@ Module PARCHES
         ' Keeps only the shared prefix, which can stop partway through a name. Example:
         ' "C:\web\index.html" and "C:\web\img\icon.ico" share "C:\web\i".
         CADENA_DE_RUTAS = TEXTOA.Remove((COINCIDENCIA - 1))
-        ' A prefix that is not an existing folder loses its last segment, so "C:\web\i"
+        ' A prefix that is not an existing folder loses its last "\" segment, so "C:\web\i"
         ' becomes "C:\web".
         ' So does an existing folder cut short before its separator: "C:\web\sub\page.html" and
         ' "C:\web\sub2\icon.ico" share "C:\web\sub", which becomes "C:\web".
@@ -41,7 +41,7 @@ Module PARCHES
             Next
         Else
             ' An existing folder prefix ends in the separator, and removing the character at
-            ' COINCIDENCIA - 2 drops that trailing separator.
+            ' COINCIDENCIA - 2 drops that trailing "\".
             CADENA_DE_RUTAS = CADENA_DE_RUTAS.Remove(COINCIDENCIA - 2, 1)
         End If
         Return CADENA_DE_RUTAS
