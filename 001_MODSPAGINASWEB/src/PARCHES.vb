@@ -13,11 +13,11 @@ Module PARCHES
         Dim CADENA_DE_RUTAS As String
         ' When the loop ends, COINCIDENCIA is one more than the length of the common prefix.
         Dim COINCIDENCIA As Integer = 1
-        Dim SUBCADENA_A_B() As Char = TEXTOA.ToCharArray
-        Dim SUBCADENA_A_A() As Char = TEXTOB.ToCharArray
+        Dim CARACTERES_A() As Char = TEXTOA.ToCharArray
+        Dim CARACTERES_B() As Char = TEXTOB.ToCharArray
 
-        For Each ITEM As String In SUBCADENA_A_B
-            If ITEM = SUBCADENA_A_A.GetValue(COINCIDENCIA - 1) Then
+        For Each ITEM As String In CARACTERES_A
+            If ITEM = CARACTERES_B.GetValue(COINCIDENCIA - 1) Then
                 COINCIDENCIA += 1
             Else
                 Exit For
@@ -87,18 +87,18 @@ Module PARCHES
                             ARCHIVO = ARCHIVO.Insert(J, "<link href=" & Chr(34) & RUTA_ICONO & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">")
                             My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False, CODIFICACION)
                         Else
-                            Dim RUTAA_AUX As String = COMPARAR_RUTAS(ITEM, RUTA_ICONO)
+                            Dim CARPETA_COMUN As String = COMPARAR_RUTAS(ITEM, RUTA_ICONO)
                             ' This only warns: the link is still written when the shared folder
                             ' does not contain RAIZ.
-                            If Not RUTAA_AUX.Contains(RAIZ) Then
+                            If Not CARPETA_COMUN.Contains(RAIZ) Then
                                 MsgBox("Aviso: el archivo " & ITEM & " no está ubicado en la carpeta raíz especificada. No funcionará cuando se publique la página web o se mueva a otro sitio.")
                             End If
                             Dim NIVEL_DE_SUBCARPETAS As Integer = 0
                             ' The number of "../" steps equals the folders between the page and
                             ' the shared folder. Example: "C:\web\sub\page.html" has 4 segments
                             ' and "C:\web" has 2, so 4 - 1 - 2 = 1.
-                            If RUTAA_AUX.Split(IO.Path.DirectorySeparatorChar).Length < (ITEM.Split(IO.Path.DirectorySeparatorChar).Length - 1) Then
-                                NIVEL_DE_SUBCARPETAS = ITEM.Split(IO.Path.DirectorySeparatorChar).Length - 1 - RUTAA_AUX.Split(IO.Path.DirectorySeparatorChar).Length
+                            If CARPETA_COMUN.Split(IO.Path.DirectorySeparatorChar).Length < (ITEM.Split(IO.Path.DirectorySeparatorChar).Length - 1) Then
+                                NIVEL_DE_SUBCARPETAS = ITEM.Split(IO.Path.DirectorySeparatorChar).Length - 1 - CARPETA_COMUN.Split(IO.Path.DirectorySeparatorChar).Length
                             End If
                             Dim RUTA_AUX As String = ""
                             If NIVEL_DE_SUBCARPETAS > 0 Then
@@ -109,7 +109,7 @@ Module PARCHES
                             ' Removes the shared folder and switches to URL slashes. Example:
                             ' "C:\web\img\icon.ico" becomes "img/icon.ico", so the href is
                             ' "../img/icon.ico".
-                            RUTA_AUX &= RUTA_ICONO.Replace(RUTAA_AUX & IO.Path.DirectorySeparatorChar, "").Replace("\", "/")
+                            RUTA_AUX &= RUTA_ICONO.Replace(CARPETA_COMUN & IO.Path.DirectorySeparatorChar, "").Replace("\", "/")
                             ARCHIVO = ARCHIVO.Insert(J, "<link href=" & Chr(34) & RUTA_AUX & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">")
                             My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False, CODIFICACION)
                         End If
@@ -127,13 +127,13 @@ Module PARCHES
                             ARCHIVO = ARCHIVO.Insert(J, "<link href=" & Chr(34) & RUTA_ICONO & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">")
                             My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False, CODIFICACION)
                         Else
-                            Dim RUTAA_AUX As String = COMPARAR_RUTAS(ITEM, RUTA_ICONO)
-                            If Not RUTAA_AUX.Contains(RAIZ) Then
+                            Dim CARPETA_COMUN As String = COMPARAR_RUTAS(ITEM, RUTA_ICONO)
+                            If Not CARPETA_COMUN.Contains(RAIZ) Then
                                 MsgBox("Aviso: el archivo " & ITEM & " no está ubicado en la carpeta raíz especificada. No funcionará cuando se publique la página web o se mueva a otro sitio.")
                             End If
                             Dim NIVEL_DE_SUBCARPETAS As Integer = 0
-                            If RUTAA_AUX.Split(IO.Path.DirectorySeparatorChar).Length < (ITEM.Split(IO.Path.DirectorySeparatorChar).Length - 1) Then
-                                NIVEL_DE_SUBCARPETAS = ITEM.Split(IO.Path.DirectorySeparatorChar).Length - 1 - RUTAA_AUX.Split(IO.Path.DirectorySeparatorChar).Length
+                            If CARPETA_COMUN.Split(IO.Path.DirectorySeparatorChar).Length < (ITEM.Split(IO.Path.DirectorySeparatorChar).Length - 1) Then
+                                NIVEL_DE_SUBCARPETAS = ITEM.Split(IO.Path.DirectorySeparatorChar).Length - 1 - CARPETA_COMUN.Split(IO.Path.DirectorySeparatorChar).Length
                             End If
                             Dim RUTA_AUX As String = ""
                             If NIVEL_DE_SUBCARPETAS > 0 Then
@@ -141,7 +141,7 @@ Module PARCHES
                                     RUTA_AUX &= "../"
                                 Next
                             End If
-                            RUTA_AUX &= RUTA_ICONO.Replace(RUTAA_AUX & IO.Path.DirectorySeparatorChar, "").Replace("\", "/")
+                            RUTA_AUX &= RUTA_ICONO.Replace(CARPETA_COMUN & IO.Path.DirectorySeparatorChar, "").Replace("\", "/")
                             ARCHIVO = ARCHIVO.Insert(J, "<link href=" & Chr(34) & RUTA_AUX & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">")
                             My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False, CODIFICACION)
                         End If
@@ -160,13 +160,13 @@ Module PARCHES
                     ARCHIVO = ARCHIVO.Insert(J, "<link href=" & Chr(34) & RUTA_ICONO & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">")
                     My.Computer.FileSystem.WriteAllText(RUTA_HTML, ARCHIVO, False, CODIFICACION)
                 Else
-                    Dim RUTAA_AUX As String = COMPARAR_RUTAS(RUTA_HTML, RUTA_ICONO)
-                    If Not RUTAA_AUX.Contains(RAIZ) Then
+                    Dim CARPETA_COMUN As String = COMPARAR_RUTAS(RUTA_HTML, RUTA_ICONO)
+                    If Not CARPETA_COMUN.Contains(RAIZ) Then
                         MsgBox("Aviso: el archivo " & RUTA_HTML & " no está ubicado en la carpeta raíz especificada. No funcionará cuando se publique la página web o se mueva a otro sitio.")
                     End If
                     Dim NIVEL_DE_SUBCARPETAS As Integer = 0
-                    If RUTAA_AUX.Split(IO.Path.DirectorySeparatorChar).Length < (RUTA_HTML.Split(IO.Path.DirectorySeparatorChar).Length - 1) Then
-                        NIVEL_DE_SUBCARPETAS = RUTA_HTML.Split(IO.Path.DirectorySeparatorChar).Length - 1 - RUTAA_AUX.Split(IO.Path.DirectorySeparatorChar).Length
+                    If CARPETA_COMUN.Split(IO.Path.DirectorySeparatorChar).Length < (RUTA_HTML.Split(IO.Path.DirectorySeparatorChar).Length - 1) Then
+                        NIVEL_DE_SUBCARPETAS = RUTA_HTML.Split(IO.Path.DirectorySeparatorChar).Length - 1 - CARPETA_COMUN.Split(IO.Path.DirectorySeparatorChar).Length
                     End If
                     Dim RUTA_AUX As String = ""
                     If NIVEL_DE_SUBCARPETAS > 0 Then
@@ -174,7 +174,7 @@ Module PARCHES
                             RUTA_AUX &= "../"
                         Next
                     End If
-                    RUTA_AUX &= RUTA_ICONO.Replace(RUTAA_AUX & IO.Path.DirectorySeparatorChar, "").Replace("\", "/")
+                    RUTA_AUX &= RUTA_ICONO.Replace(CARPETA_COMUN & IO.Path.DirectorySeparatorChar, "").Replace("\", "/")
                     ARCHIVO = ARCHIVO.Insert(J, "<link href=" & Chr(34) & RUTA_AUX & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">")
                     My.Computer.FileSystem.WriteAllText(RUTA_HTML, ARCHIVO, False, CODIFICACION)
                 End If
@@ -202,13 +202,13 @@ Module PARCHES
                         ARCHIVO = ARCHIVO.Replace("<link href=" & Chr(34) & RUTA_ICONO & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">" & vbNewLine & "</HEAD>", "</HEAD>")
                         My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False, CODIFICACION)
                     Else
-                        Dim RUTAA_AUX As String = COMPARAR_RUTAS(ITEM, RUTA_ICONO)
-                        If Not RUTAA_AUX.Contains(RAIZ) Then
+                        Dim CARPETA_COMUN As String = COMPARAR_RUTAS(ITEM, RUTA_ICONO)
+                        If Not CARPETA_COMUN.Contains(RAIZ) Then
                             MsgBox("Aviso: el archivo " & ITEM & " no está ubicado en la carpeta raíz especificada. No funcionará cuando se publique la página web o se mueva a otro sitio.")
                         End If
                         Dim NIVEL_DE_SUBCARPETAS As Integer = 0
-                        If RUTAA_AUX.Split(IO.Path.DirectorySeparatorChar).Length < (ITEM.Split(IO.Path.DirectorySeparatorChar).Length - 1) Then
-                            NIVEL_DE_SUBCARPETAS = ITEM.Split(IO.Path.DirectorySeparatorChar).Length - 1 - RUTAA_AUX.Split(IO.Path.DirectorySeparatorChar).Length
+                        If CARPETA_COMUN.Split(IO.Path.DirectorySeparatorChar).Length < (ITEM.Split(IO.Path.DirectorySeparatorChar).Length - 1) Then
+                            NIVEL_DE_SUBCARPETAS = ITEM.Split(IO.Path.DirectorySeparatorChar).Length - 1 - CARPETA_COMUN.Split(IO.Path.DirectorySeparatorChar).Length
                         End If
                         Dim RUTA_AUX As String = ""
                         If NIVEL_DE_SUBCARPETAS > 0 Then
@@ -216,7 +216,7 @@ Module PARCHES
                                 RUTA_AUX &= "../"
                             Next
                         End If
-                        RUTA_AUX &= RUTA_ICONO.Replace(RUTAA_AUX & IO.Path.DirectorySeparatorChar, "").Replace("\", "/")
+                        RUTA_AUX &= RUTA_ICONO.Replace(CARPETA_COMUN & IO.Path.DirectorySeparatorChar, "").Replace("\", "/")
                         ' The relative href depends on where the page sits now, so a page that has
                         ' moved since the add no longer matches its link.
                         ARCHIVO = ARCHIVO.Replace("<link href=" & Chr(34) & RUTA_AUX & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">" & vbNewLine & "</head>", "</head>")
@@ -231,13 +231,13 @@ Module PARCHES
                         ARCHIVO = ARCHIVO.Replace("<link href=" & Chr(34) & RUTA_ICONO & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">" & vbNewLine & "</HEAD>", "</HEAD>")
                         My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False, CODIFICACION)
                     Else
-                        Dim RUTAA_AUX As String = COMPARAR_RUTAS(ITEM, RUTA_ICONO)
-                        If Not RUTAA_AUX.Contains(RAIZ) Then
+                        Dim CARPETA_COMUN As String = COMPARAR_RUTAS(ITEM, RUTA_ICONO)
+                        If Not CARPETA_COMUN.Contains(RAIZ) Then
                             MsgBox("Aviso: el archivo " & ITEM & " no está ubicado en la carpeta raíz especificada. No funcionará cuando se publique la página web o se mueva a otro sitio.")
                         End If
                         Dim NIVEL_DE_SUBCARPETAS As Integer = 0
-                        If RUTAA_AUX.Split(IO.Path.DirectorySeparatorChar).Length < (ITEM.Split(IO.Path.DirectorySeparatorChar).Length - 1) Then
-                            NIVEL_DE_SUBCARPETAS = ITEM.Split(IO.Path.DirectorySeparatorChar).Length - 1 - RUTAA_AUX.Split(IO.Path.DirectorySeparatorChar).Length
+                        If CARPETA_COMUN.Split(IO.Path.DirectorySeparatorChar).Length < (ITEM.Split(IO.Path.DirectorySeparatorChar).Length - 1) Then
+                            NIVEL_DE_SUBCARPETAS = ITEM.Split(IO.Path.DirectorySeparatorChar).Length - 1 - CARPETA_COMUN.Split(IO.Path.DirectorySeparatorChar).Length
                         End If
                         Dim RUTA_AUX As String = ""
                         If NIVEL_DE_SUBCARPETAS > 0 Then
@@ -245,7 +245,7 @@ Module PARCHES
                                 RUTA_AUX &= "../"
                             Next
                         End If
-                        RUTA_AUX &= RUTA_ICONO.Replace(RUTAA_AUX & IO.Path.DirectorySeparatorChar, "").Replace("\", "/")
+                        RUTA_AUX &= RUTA_ICONO.Replace(CARPETA_COMUN & IO.Path.DirectorySeparatorChar, "").Replace("\", "/")
                         ARCHIVO = ARCHIVO.Replace("<link href=" & Chr(34) & RUTA_AUX & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">" & vbNewLine & "</head>", "</head>")
                         ARCHIVO = ARCHIVO.Replace("<link href=" & Chr(34) & RUTA_AUX & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">" & vbNewLine & "</HEAD>", "</HEAD>")
                         My.Computer.FileSystem.WriteAllText(ITEM, ARCHIVO, False, CODIFICACION)
@@ -260,14 +260,14 @@ Module PARCHES
                 ARCHIVO = ARCHIVO.Replace("<link href=" & Chr(34) & RUTA_ICONO & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">" & vbNewLine & "</HEAD>", "</HEAD>")
                 My.Computer.FileSystem.WriteAllText(RUTA_HTML, ARCHIVO, False, CODIFICACION)
             Else
-                Dim RUTAA_AUX As String = COMPARAR_RUTAS(RUTA_HTML, RUTA_ICONO)
-                If Not RUTAA_AUX.Contains(RAIZ) Then
+                Dim CARPETA_COMUN As String = COMPARAR_RUTAS(RUTA_HTML, RUTA_ICONO)
+                If Not CARPETA_COMUN.Contains(RAIZ) Then
                     MsgBox("Aviso: el archivo " & RUTA_HTML & " no está ubicado en la carpeta raíz especificada. No funcionará cuando se" &
                            " publique la página web o se mueva a otro sitio.")
                 End If
                 Dim NIVEL_DE_SUBCARPETAS As Integer = 0
-                If RUTAA_AUX.Split(IO.Path.DirectorySeparatorChar).Length < (RUTA_HTML.Split(IO.Path.DirectorySeparatorChar).Length - 1) Then
-                    NIVEL_DE_SUBCARPETAS = RUTA_HTML.Split(IO.Path.DirectorySeparatorChar).Length - 1 - RUTAA_AUX.Split(IO.Path.DirectorySeparatorChar).Length
+                If CARPETA_COMUN.Split(IO.Path.DirectorySeparatorChar).Length < (RUTA_HTML.Split(IO.Path.DirectorySeparatorChar).Length - 1) Then
+                    NIVEL_DE_SUBCARPETAS = RUTA_HTML.Split(IO.Path.DirectorySeparatorChar).Length - 1 - CARPETA_COMUN.Split(IO.Path.DirectorySeparatorChar).Length
                 End If
                 Dim RUTA_AUX As String = ""
                 If NIVEL_DE_SUBCARPETAS > 0 Then
@@ -275,7 +275,7 @@ Module PARCHES
                         RUTA_AUX &= "../"
                     Next
                 End If
-                RUTA_AUX &= RUTA_ICONO.Replace(RUTAA_AUX & IO.Path.DirectorySeparatorChar, "").Replace("\", "/")
+                RUTA_AUX &= RUTA_ICONO.Replace(CARPETA_COMUN & IO.Path.DirectorySeparatorChar, "").Replace("\", "/")
                 ARCHIVO = ARCHIVO.Replace("<link href=" & Chr(34) & RUTA_AUX & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">" & vbNewLine & "</head>", "</head>")
                 ARCHIVO = ARCHIVO.Replace("<link href=" & Chr(34) & RUTA_AUX & Chr(34) & " rel=" & Chr(34) & "shortcut icon" & Chr(34) & ">" & vbNewLine & "</HEAD>", "</HEAD>")
                 My.Computer.FileSystem.WriteAllText(RUTA_HTML, ARCHIVO, False, CODIFICACION)
